@@ -9,6 +9,30 @@ Imports Microsoft.Owin.Security.Cookies
 Imports System.Security.Principal
 
 ''' <summary>
+''' The signed-in user, stored in AspNetUsers.
+''' </summary>
+Public Class ApplicationUser
+    Inherits IdentityUser
+
+    Public Function GenerateUserIdentityAsync(ByVal manager As UserManager(Of ApplicationUser)) As Task(Of ClaimsIdentity)
+        ' The cookie identity's authentication type must match the one in CookieAuthenticationOptions.
+        Return manager.CreateIdentityAsync(Me, DefaultAuthenticationTypes.ApplicationCookie)
+    End Function
+End Class
+
+Public Class ApplicationDbContext
+    Inherits IdentityDbContext(Of ApplicationUser)
+
+    Public Sub New()
+        MyBase.New("DefaultConnection", throwIfV1Schema:=False)
+    End Sub
+
+    Public Shared Function Create() As ApplicationDbContext
+        Return New ApplicationDbContext()
+    End Function
+End Class
+
+''' <summary>
 ''' The email channel used by the "Email Code" two-factor provider.
 ''' </summary>
 Public Class EmailService

@@ -1,0 +1,3 @@
+Public Class ViewSwitcher
+    Inherits System.Web.UI.UserControl
+End Class
