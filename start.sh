@@ -16,7 +16,7 @@ trap 'exit 0' INT TERM
 dotnet build "$root/src/GALRAVIK.vbproj" -nologo -v q
 if [ -d "$root/stubs/SqlServer" ]; then
   dotnet build "$root/stubs/SqlServer" -nologo -v q -o "$root/stubs/SqlServer/bin/out"
-  dotnet "$root/stubs/SqlServer/bin/out/SqlServer.dll" & pids+=($!)
+  dotnet "$root/stubs/SqlServer/bin/out/SqlServer.dll" "$root/src/App_Data/RENROLIO.sql" & pids+=($!)
 fi
 
 fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:$fcgi /loglevels=Error > "$run/fcgi.log" 2>&1 & pids+=($!)

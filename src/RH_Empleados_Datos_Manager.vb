@@ -37,7 +37,23 @@ Public Class RH_Empleados_Datos_Manager
                    ByVal CP As Integer, ByVal TelCasa As String, ByVal TelCel As String, ByVal Dir As String, ByVal Valid As Boolean, _
                    ByVal EdoCiv As Integer, ByVal EdoMex As Integer, ByVal MunMex As Integer, ByVal LocMex As Integer)
 
-        Dim DatosNEmp As New RH_Empleados_Datos
+        Dim DatosNEmp As RH_Empleados_Datos = DB_Data.RH_Empleados_Datos.Find(id)
 
+        DatosNEmp.Emp_NoEmp = NoEmp
+        DatosNEmp.Emp_Nombre = Nombre
+        DatosNEmp.Emp_ApePaterno = ApePat
+        DatosNEmp.Emp_ApeMaterno = ApeMat
+        DatosNEmp.Emp_Edad = Edad
+        DatosNEmp.Emp_CP = CP
+        DatosNEmp.Emp_TelCasa = TelCasa
+        DatosNEmp.Emp_TelCelular = TelCel
+        DatosNEmp.Emp_Direccion = Dir
+        DatosNEmp.IsValid = Valid
+        DatosNEmp.Id_EdoCivil = EdoCiv
+        DatosNEmp.Id_Estado = EdoMex
+        DatosNEmp.Id_Municipio = MunMex
+        DatosNEmp.Id_Localidad = LocMex
+
+        DB_Data.SaveChanges()
     End Sub
 End Class
