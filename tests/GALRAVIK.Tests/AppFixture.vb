@@ -1,3 +1,5 @@
+Imports System.Data
+Imports System.Configuration
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
@@ -13,6 +15,12 @@ Public Class AppFixture
     Public ReadOnly BaseUrl As String
 
     Public Sub New()
+        ' Outside a web host, Mono's System.Web puts its own configuration in place the first time it
+        ' starts (a page made, or Entity Framework looking for ASP.NET); the test's configuration stays.
+        Dim field = GetType(ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim saved = field.GetValue(Nothing)
+        Call New System.Web.UI.Page().ToString()
+        field.SetValue(Nothing, saved)
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
@@ -65,6 +73,14 @@ Public Class AppFixture
         Next
         Return client.PostAsync(BaseUrl & url, New FormUrlEncodedContent(form)).Result
     End Function
+
+    ''' <summary>Runs one statement of the test's own on the database the program uses.</summary>
+    Public Sub Sql(statement As String)
+        Using con As New SqlClient.SqlConnection(ConfigurationManager.ConnectionStrings("MelriNex_TI").ConnectionString)
+            con.Open()
+            Call New SqlClient.SqlCommand(statement, con).ExecuteNonQuery()
+        End Using
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", "-TERM " & server.Id).WaitForExit()

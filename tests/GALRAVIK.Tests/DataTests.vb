@@ -51,22 +51,13 @@ Public Class DataTests
         Return ds.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(name))).ToArray()
     End Function
 
-    ''' <summary>Mono's System.Web puts its own configuration in place when a page is made, outside a web host; the test's stays.</summary>
-    Private Shared Function NewPage(Of T As New)() As T
-        Dim field = GetType(System.Configuration.ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static)
-        Dim saved = field.GetValue(Nothing)
-        Dim page As New T()
-        field.SetValue(Nothing, saved)
-        Return page
-    End Function
-
     Private Shared Sub SetControl(page As Object, name As String, value As Object)
         page.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(page, value)
     End Sub
 
     <Fact>
     Public Sub CatalogQueriesReturnTheSeededRows()
-        Dim page = NewPage(Of RH_Datos_Empleado)()
+        Dim page As New RH_Datos_Empleado()
         Assert.Equal({"SOLTERO(A)", "CASADO(A)", "DIVORCIADO(A)", "VIUDO(A)", "UNIÓN LIBRE"}, Column(page.getEstadoCivil(), "EdoCivil_Descr"))
         Assert.Equal({"JALISCO", "NUEVO LEÓN", "YUCATÁN"}, Column(page.getEstados(), "Descr_Estado"))
         Dim estado As New DropDownList()
@@ -81,7 +72,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub MaritalStatusPageGetDataListsTheCatalog()
-        Dim statuses = NewPage(Of _Default1)().GetData().ToList()
+        Dim statuses = New _Default1().GetData().ToList()
         Assert.Equal(6, statuses.Count)
         Assert.Contains(statuses, Function(s) s.EdoCivil_Descr = "SEPARADO(A)" AndAlso Not s.IsValid)
     End Sub
