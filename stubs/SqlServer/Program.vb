@@ -34,7 +34,8 @@ Module Program
             Dim worker As New Threading.Thread(Sub()
                                                    Try
                                                        session.Run()
-                                                   Catch ex As IOException
+                                                   Catch ex As Exception
+                                                       Console.Error.WriteLine("SQL Server stand-in: " & ex.Message)
                                                    Finally
                                                        client.Close()
                                                    End Try

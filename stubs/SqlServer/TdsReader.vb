@@ -62,6 +62,16 @@ Class TdsReader
                         Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(raw, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(raw, 4) / 0.3))
                     Case Else : Return Number(raw)
                 End Select
+            Case &H2A ' DATETIME2N: time in 10^-scale seconds, then days since 0001-01-01 in three bytes
+                Dim scale = U8()
+                Dim raw = Bytes(U8())
+                If raw.Length = 0 Then Return Nothing
+                Dim units As Long = 0
+                For i = raw.Length - 4 To 0 Step -1
+                    units = units * 256 + raw(i)
+                Next
+                Dim days = raw(raw.Length - 3) + raw(raw.Length - 2) * 256 + raw(raw.Length - 1) * 65536
+                Return New DateTime(1, 1, 1).AddDays(days).AddTicks(units * CLng(10 ^ (7 - scale)))
             Case &HE7, &HEF, &HA7, &HAF ' NVARCHAR, NCHAR, VARCHAR, CHAR
                 Dim maxLength = U16()
                 Skip(5)

@@ -74,6 +74,14 @@ Public Class AppFixture
         Return client.PostAsync(BaseUrl & url, New FormUrlEncodedContent(form)).Result
     End Function
 
+    Public Const Password = "Galravik1!"
+
+    ''' <summary>Posts the login form; the client keeps the cookie.</summary>
+    Public Function SignIn(client As HttpClient, user As String, Optional password As String = Password) As HttpResponseMessage
+        Return PostBack(client, "/Account/Login", GetPage(client, "/Account/Login"), New Dictionary(Of String, String) From {
+            {"ctl00$MainContent$UserName", user}, {"ctl00$MainContent$Password", password}, {"ctl00$MainContent$LogInButton", "x"}})
+    End Function
+
     ''' <summary>Runs one statement of the test's own on the database the program uses.</summary>
     Public Sub Sql(statement As String)
         Using con As New SqlClient.SqlConnection(ConfigurationManager.ConnectionStrings("MelriNex_TI").ConnectionString)
