@@ -15,9 +15,6 @@ Imports Owin
 
 Namespace Microsoft.AspNet.Identity
     Public Class IdentityMessage
-        Public Property Destination As String
-        Public Property Subject As String
-        Public Property Body As String
     End Class
 
     Public Interface IIdentityMessageService
@@ -278,7 +275,6 @@ Namespace Microsoft.AspNet.Identity.Owin
     Public Enum SignInStatus
         Success
         LockedOut
-        RequiresVerification
         Failure
     End Enum
 
