@@ -18,7 +18,7 @@ Public Class RegistrationTests
     End Function
 
     Private Shared Function Disabled(html As String, list As String) As Boolean
-        Return Regex.Match(html, "<select name=""ctl00\$MainContent\$" & list & """[^>]*>").Value.Contains("aspNetDisabled")
+        Return Regex.Match(html, "<select name=""ctl00\$MainContent\$" & list & """[^>]*>").Value.Contains("disabled=""disabled""")
     End Function
 
     Private Function Change(client As HttpClient, html As String, list As String, value As String) As String
