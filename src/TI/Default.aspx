@@ -1,5 +1,5 @@
 <%@ Page Language="VB" AutoEventWireup="true" CodeBehind="Default.aspx.vb" Inherits="GALRAVIK._Default1" %>
-<%-- Web Forms model binding (ItemType, SelectMethod) and Dynamic Data field templates: ASP.NET 4.5; Mono can't open this page. --%>
+<%-- Web Forms model binding (ItemType, SelectMethod) and Dynamic Data field templates: ASP.NET 4.5; Mono opens this page but shows an empty grid. --%>
 <!DOCTYPE html>
 <html lang="es">
 <head runat="server">
