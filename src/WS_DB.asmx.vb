@@ -28,6 +28,7 @@ Public Class WS_DB
         Dim data As DbSet(Of V_RH_Empleados_Contactos) = context.V_RH_Empleados_Contactos
 
         Dim lista As List(Of V_RH_Empleados_Contactos) = data.Where(Function(x) x.IsValid = True).ToList()
+        context.Dispose()
 
         Dim count As Integer = lista.Count
 
@@ -42,6 +43,7 @@ Public Class WS_DB
         Dim context As New RENROLIO_Entities
         Dim data As DbSet(Of V_RH_Empleados_Contactos) = context.V_RH_Empleados_Contactos
         Dim lista As List(Of V_RH_Empleados_Contactos) = data.Where(Function(x) x.IsValid = True).ToList()
+        context.Dispose()
         Return lista
     End Function
 

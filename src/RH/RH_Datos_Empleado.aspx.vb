@@ -54,11 +54,11 @@ Public Class RH_Datos_Empleado
                 'el proceso debe continuar
                 guardaEmpleado()
                 jsAlert("Se ha guardado la información de manera correcta!")
-                Response.Redirect("http://www.empresa.example")
+                Response.Write("<script language='javascript'>window.location='http://www.empresa.example';</script>")
             End If
         Else
             jsAlert("El número de empleado ya ha sido registrado en la Base de Datos!")
-            Response.Redirect("RH_Datos_Empleado.aspx")
+            Response.Write("<script language='javascript'>window.location='RH_Datos_Empleado.aspx';</script>")
         End If
     End Sub
 
@@ -113,6 +113,7 @@ Public Class RH_Datos_Empleado
         ' This is an exact string match on the employee number. Zero matching rows returns False.
         Dim data = From v In db.RH_Empleados_Datos Where v.Emp_NoEmp = NoEmp
         valor = data.Count()
+        db.Dispose()
 
         If valor = 0 Then
             Return False

@@ -150,7 +150,11 @@ Public Class RH_Empleados_Resumen
     Private Sub GridView1_PageIndexChanging(sender As Object, e As GridViewPageEventArgs) Handles GridView1.PageIndexChanging
         ' The new index has to be set before rebinding, or the grid would still show the old page.
         GridView1.PageIndex = e.NewPageIndex
-        bindGridview_EF()
+        ' The page is cut from the rows in the sort order that SortRecords chose last.
+        Dim dt As DataTable = bindGridview_EF_Dt()
+        dt.DefaultView.Sort = ViewState("Sort")
+        GridView1.DataSource = dt
+        GridView1.DataBind()
         'COUNT
         Me.lbl_count.Text = ""
         Me.lbl_count.Text = "Se han registrado: " & GetEmpsCount() & " empleados."
@@ -174,6 +178,7 @@ Public Class RH_Empleados_Resumen
         ' only. The sort expression must match a property name of the view row.
         Dim dt As DataTable = bindGridview_EF_Dt()
         dt.DefaultView.Sort = sortExpression & direction
+        ViewState("Sort") = dt.DefaultView.Sort
         GridView1.DataSource = dt
         GridView1.DataBind()
     End Sub

@@ -7,6 +7,7 @@ Public Class RegistrationTests
     Private ReadOnly app As AppFixture
     Private Const Url = "/RH/RH_Datos_Empleado.aspx"
     Private Const Field = "ctl00$MainContent$"
+    Private Const Saved = "<script language='javascript'>alert('Se ha guardado la información de manera correcta!');</script>"
 
     Public Sub New(app As AppFixture)
         Me.app = app
@@ -68,8 +69,7 @@ Public Class RegistrationTests
     Public Sub CompleteFormSavesEmployeeAndBothContacts()
         Dim number = "R" & Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim response = Submit(app.NewClient(), number, "InsertButton", New Dictionary(Of String, String) From {{"Nombre", number}})
-        Assert.Equal(HttpStatusCode.Found, response.StatusCode)
-        Assert.Equal("http://www.empresa.example/", response.Headers.Location.ToString())
+        Assert.StartsWith(Saved & "<script language='javascript'>window.location='http://www.empresa.example';</script>", response.Content.ReadAsStringAsync().Result)
         Dim employee = New RENROLIO_Entities().RH_Empleados_Datos.Single(Function(e) e.Emp_NoEmp = number)
         Assert.Equal({2, 14, 2, 5, 31, 44100}, {employee.Id_EdoCivil, employee.Id_Estado, employee.Id_Municipio, employee.Id_Localidad, employee.Emp_Edad, employee.Emp_CP})
         Dim client = app.NewClient()
@@ -92,10 +92,10 @@ Public Class RegistrationTests
     <Fact>
     Public Sub StoredEmployeeNumberIsRefusedAndCancelSavesNothing()
         Dim number = "N" & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Assert.Equal(HttpStatusCode.Found, Submit(app.NewClient(), number, "InsertButton", New Dictionary(Of String, String)).StatusCode)
+        Assert.StartsWith(Saved, Submit(app.NewClient(), number, "InsertButton", New Dictionary(Of String, String)).Content.ReadAsStringAsync().Result)
         Dim again = Submit(app.NewClient(), number, "InsertButton", New Dictionary(Of String, String) From {{"Nombre", "Otra"}})
-        Assert.Equal(HttpStatusCode.Found, again.StatusCode)
-        Assert.EndsWith("/RH/RH_Datos_Empleado.aspx", again.Headers.Location.ToString())
+        Assert.StartsWith("<script language='javascript'>alert('El número de empleado ya ha sido registrado en la Base de Datos!');</script>" &
+                          "<script language='javascript'>window.location='RH_Datos_Empleado.aspx';</script>", again.Content.ReadAsStringAsync().Result)
         Assert.Equal(1, Stored(number))
 
         Dim other = "C" & number

@@ -63,7 +63,7 @@ Public Class SummaryTests
     End Sub
 
     <Fact>
-    Public Sub SortingByAColumnFlipsDirectionOnEachClick()
+    Public Sub SortingByAColumnFlipsDirectionOnEachClickAndHoldsAcrossPages()
         Dim client = app.NewClient()
         Dim html = app.GetPage(client, Url)
         Dim sortByName = New Dictionary(Of String, String) From {{"__EVENTTARGET", "ctl00$MainContent$GridView1"}, {"__EVENTARGUMENT", "Sort$Nombre"}}
@@ -71,5 +71,7 @@ Public Class SummaryTests
         Assert.Equal({"E06", "E02", "E12"}, Numbers(descending).Take(3))
         Dim ascending = Post(client, descending, sortByName)
         Assert.Equal({"E04", "E01", "E03"}, Numbers(ascending).Take(3))
+        Dim page2 = Post(client, ascending, New Dictionary(Of String, String) From {{"__EVENTTARGET", "ctl00$MainContent$GridView1"}, {"__EVENTARGUMENT", "Page$2"}})
+        Assert.Equal({"E02", "E06"}, Numbers(page2))
     End Sub
 End Class
