@@ -198,6 +198,8 @@ Public Class RH_Empleados_Resumen
     Protected Sub btn_buscar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_buscar.Click
         'ADD VALIDATION FOR GROUPVALIDATION
         If Page.IsValid Then
+            ' A search shows its rows unsorted, so the pages after it stay unsorted too.
+            ViewState("Sort") = Nothing
             bindGridview_EF()
             'COUNT
             Me.lbl_count.Text = ""
