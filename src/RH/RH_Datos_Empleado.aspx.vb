@@ -126,14 +126,12 @@ Public Class RH_Datos_Empleado
         Dim strConnString As String = System.Configuration.ConfigurationManager.ConnectionStrings("MelriNex_TI").ConnectionString
         Dim con As New SqlConnection(strConnString)
         Dim strQuery As String
-        Dim cmd As SqlCommand
         Dim da As SqlDataAdapter
         Dim ds As DataSet
 
         ' Only marital statuses with IsValid = '1' are offered.
         strQuery = "SELECT * FROM CAT_RH_EdoCivil WHERE IsValid = '1' "
 
-        cmd = New SqlCommand(strQuery)
         da = New SqlDataAdapter(strQuery, con)
         ds = New DataSet()
         ' Fill opens the closed connection itself and closes it again afterwards.
@@ -145,13 +143,11 @@ Public Class RH_Datos_Empleado
         Dim strConnString As String = System.Configuration.ConfigurationManager.ConnectionStrings("MelriNex_TI").ConnectionString
         Dim con As New SqlConnection(strConnString)
         Dim strQuery As String
-        Dim cmd As SqlCommand
         Dim da As SqlDataAdapter
         Dim ds As DataSet
 
         strQuery = "SELECT * FROM CAT_EstadosMex"
 
-        cmd = New SqlCommand(strQuery)
         da = New SqlDataAdapter(strQuery, con)
         ds = New DataSet()
         da.Fill(ds)
@@ -173,7 +169,7 @@ Public Class RH_Datos_Empleado
         cmd = New SqlCommand(strQuery, con)
         ' This runs only when SelectedIndex <> 0, so the value is a real Id_Estado and never the
         ' placeholder.
-        cmd.Parameters.AddWithValue("@Id_Estado", ddl_Estado.SelectedValue.ToString())
+        cmd.Parameters.AddWithValue("@Id_Estado", ddl_Estado.SelectedValue)
         da = New SqlDataAdapter(cmd)
         ds = New DataSet()
         da.Fill(ds)
@@ -194,7 +190,7 @@ Public Class RH_Datos_Empleado
 
         cmd = New SqlCommand(strQuery, con)
         ' This runs only when SelectedIndex <> 0, so the value is a real Id_Municipio.
-        cmd.Parameters.AddWithValue("@Id_Municipio", ddl_Municipio.SelectedValue.ToString())
+        cmd.Parameters.AddWithValue("@Id_Municipio", ddl_Municipio.SelectedValue)
         da = New SqlDataAdapter(cmd)
         ds = New DataSet()
         da.Fill(ds)
@@ -203,8 +199,6 @@ Public Class RH_Datos_Empleado
 
     Private Sub ddl_Estado_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddl_Estado.SelectedIndexChanged
         If ddl_Estado.SelectedIndex <> 0 Then
-            Dim Valor As Integer = 0
-
             'Activa el combo de municipios:
             ddl_Municipio.Items.Clear()
             ddl_Municipio.DataSource = getMunicipios()
@@ -237,8 +231,6 @@ Public Class RH_Datos_Empleado
 
     Private Sub ddl_Municipio_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddl_Municipio.SelectedIndexChanged
         If ddl_Municipio.SelectedIndex <> 0 Then
-            Dim Valor As Integer = 0
-
             'Activa el combo de colonias:
             ddl_Colonia.Items.Clear()
             ddl_Colonia.DataSource = getLocalidades()
