@@ -106,7 +106,7 @@ Public Class RH_Empleados_Resumen
         For Each rec As T In varlist
             ' Use reflection to get property names, to create table, Only first time, others will follow 
             If oProps Is Nothing Then
-                oProps = (CType(rec.[GetType](), Type)).GetProperties()
+                oProps = rec.GetType().GetProperties()
                 For Each pi As PropertyInfo In oProps
                     Dim colType As Type = pi.PropertyType
                     ' DataColumn cannot take a Nullable type, so Nullable(Of Integer) becomes an
